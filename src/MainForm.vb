@@ -4,7 +4,7 @@ Imports System.ComponentModel
 ''' Main window that builds its controls in code at load, fills a ListView with one row per running
 ''' process and acts on the selected row; every reload path goes through CargarProcesos.
 ''' </summary>
-Public Class Form1
+Public Class MainForm
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = "Monitor de Procesos - VB.NET"
