@@ -59,4 +59,71 @@ Public Class InicioTests
         Assert.Equal(id, Numero_Registro)
         Assert.True(MainFormAbierto())
     End Sub
+
+    Private Function Registro() As Object()
+        Return {Sql("SELECT fecha_actualizacion FROM Registro WHERE numero_registro = @p0", id),
+                Sql("SELECT actualizar_inicio FROM Registro WHERE numero_registro = @p0", id)}
+    End Function
+
+    <Fact>
+    Public Sub BuildMasViejaQueElRegistroTerminaElArranque()
+        Registrar(fecha_actualizacion_G.AddDays(1), True)
+        Publicar(fecha_actualizacion_G, False)
+
+        Assert.Equal({"Debes instalar la ultima version del software que descargaste."}, Arrancar(DialogResult.OK))
+
+        Assert.Equal({CObj(fecha_actualizacion_G.AddDays(1)), True}, Registro())
+        Assert.False(MainFormAbierto())
+    End Sub
+
+    <Fact>
+    Public Sub BuildActualizadaSellaElRegistroYSigue()
+        Registrar(fecha_actualizacion_G.AddDays(-2), True)
+        Publicar(fecha_actualizacion_G.AddDays(-1), False)
+        Dim antes As Date = Now.AddSeconds(-1)
+
+        Assert.Empty(Arrancar(DialogResult.OK))
+
+        Dim fila = Registro()
+        Assert.InRange(CDate(fila(0)), antes, Now)
+        Assert.False(CBool(fila(1)))
+        Assert.Equal(id, Numero_Registro)
+        Assert.True(MainFormAbierto())
+    End Sub
+
+    <Fact>
+    Public Sub VersionNuevaOpcionalCancelarSigue()
+        Registrar(Today.AddDays(-2), False)
+        Publicar(Today.AddDays(-1), False)
+
+        Assert.Equal({"Existe una nueva versión del software. Desea instalarla?"}, Arrancar(DialogResult.Cancel))
+
+        Assert.False(CBool(Registro()(1)))
+        Assert.Equal(id, Numero_Registro)
+        Assert.True(MainFormAbierto())
+    End Sub
+
+    ' Mono cannot open the installer link: its Win32Exception reaches Application.ThreadException,
+    ' so these check what happens up to that hand-off.
+    <Theory>
+    <InlineData(False, "Existe una nueva versión del software. Desea instalarla?")>
+    <InlineData(True, "Debe instalar la nueva version del software.")>
+    Public Sub VersionNuevaAceptadaUObligatoriaMarcaElRegistro(obligatorio As Boolean, mensaje As String)
+        Registrar(Today.AddDays(-2), False)
+        Publicar(Today.AddDays(-1), obligatorio)
+        Dim errores As New List(Of Exception)
+        Dim anotar As Threading.ThreadExceptionEventHandler = Sub(s, e) errores.Add(e.Exception)
+        AddHandler Application.ThreadException, anotar
+
+        Try
+            Assert.Equal({mensaje}, Arrancar(DialogResult.OK))
+        Finally
+            RemoveHandler Application.ThreadException, anotar
+        End Try
+
+        Assert.True(CBool(Registro()(1)))
+        Assert.All(errores, Sub(e) Assert.IsType(Of ComponentModel.Win32Exception)(e))
+        Assert.Null(Numero_Registro)
+        Assert.False(MainFormAbierto())
+    End Sub
 End Class
