@@ -15,6 +15,7 @@ Public Class MainForm
         CrearControles()
         ConfigurarListView()
         CargarProcesos()
+        IniciarActualizacionAutomatica()
     End Sub
 
     Private Sub CrearControles()
