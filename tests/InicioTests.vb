@@ -26,6 +26,12 @@ Public Class InicioTests
         Sql("INSERT INTO Actualizaciones (fecha, obligatorio) VALUES (@p0, @p1)", fecha, obligatorio)
     End Sub
 
+    ''' <summary>This machine's fecha_actualizacion and actualizar_inicio.</summary>
+    Private Function Registro() As Object()
+        Return {Sql("SELECT fecha_actualizacion FROM Registro WHERE numero_registro = @p0", id),
+                Sql("SELECT actualizar_inicio FROM Registro WHERE numero_registro = @p0", id)}
+    End Function
+
     Private Function Arrancar(ParamArray respuestas() As DialogResult) As List(Of String)
         Return Responder(AddressOf New Inicio().Show, respuestas)
     End Function
@@ -59,11 +65,6 @@ Public Class InicioTests
         Assert.Equal(id, Numero_Registro)
         Assert.True(MainFormAbierto())
     End Sub
-
-    Private Function Registro() As Object()
-        Return {Sql("SELECT fecha_actualizacion FROM Registro WHERE numero_registro = @p0", id),
-                Sql("SELECT actualizar_inicio FROM Registro WHERE numero_registro = @p0", id)}
-    End Function
 
     <Fact>
     Public Sub BuildMasViejaQueElRegistroTerminaElArranque()
