@@ -164,6 +164,8 @@ Public Class MainForm
 
                 Catch ex As Exception
                     ' Ignorar procesos que no se pueden acceder
+                Finally
+                    proceso.Dispose()
                 End Try
             Next
 
@@ -223,8 +225,9 @@ Public Class MainForm
                 If confirmacion = DialogResult.Yes Then
                     ' GetProcessById throws if no process has that ID anymore, and that error
                     ' lands in the general Catch below.
-                    Dim proceso As Process = Process.GetProcessById(id)
-                    proceso.Kill()
+                    Using proceso As Process = Process.GetProcessById(id)
+                        proceso.Kill()
+                    End Using
                     MessageBox.Show($"Proceso {nombre} cerrado correctamente", "Éxito",
                                MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' Reloading drops the killed row and refreshes the counter.
