@@ -6,7 +6,7 @@ Imports System.ComponentModel
 ''' </summary>
 Public Class MainForm
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = "Monitor de Procesos - VB.NET"
         Me.Size = New Size(900, 600)
 
